@@ -28,7 +28,7 @@ Module Program
             buttons(element.Name) = element
             Console.WriteLine(element.Name & ": " & element.Content)
         ElseIf TypeOf element Is Image Then
-            Console.WriteLine(element.Name & ": " & element.Source.UriSource.ToString())
+            Console.WriteLine(element.Name & ": " & element.Source?.UriSource.OriginalString)
         ElseIf TypeOf element Is Panel Then
             For Each child In element.Children
                 Show(child)
