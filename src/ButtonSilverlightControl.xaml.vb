@@ -61,7 +61,7 @@ Partial Public Class ButtonSilverlightControl
         ' CurrentState is Nothing before the first step, so that step goes to
         ' ImageTransitionShow2. Alternating makes every step a real state change.
         If ImageShowArea.VisualStateGroup.CurrentState IsNot Nothing AndAlso _
-        ImageShowArea.VisualStateGroup.CurrentState.Name.ToString = "ImageTransitionShow2" Then
+        ImageShowArea.VisualStateGroup.CurrentState.Name = "ImageTransitionShow2" Then
             VisualStateManager.GoToState(ImageShowArea, "ImageTransitionShow", True)
         Else
             VisualStateManager.GoToState(ImageShowArea, "ImageTransitionShow2", True)
